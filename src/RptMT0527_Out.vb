@@ -319,13 +319,13 @@ Public Class RptMT0527_Out
             Dim flag As Boolean
             flag = gobjSyohn.fnc商品_get
             If flag = True Then
-                ' On a successful lookup, the name comes from slot 0 with a comma appended.
-                Me.Fields("NM").Value = gobjSyohn.mudtSYOHN(0).mstrNM & ","
+                ' On a successful lookup, the name comes from slot 0.
+                Me.Fields("NM").Value = gobjSyohn.mudtSYOHN(0).mstrNM
             Else
                 With gobjCommDB
                     ' If the product is not found, message 87 is shown in the name column instead.
                     If .FncGET_MSG(87, 87) = True Then
-                        Me.Fields("NM").Value = .mstrMsg_1 & ","
+                        Me.Fields("NM").Value = .mstrMsg_1
                     End If
                 End With
             End If
@@ -414,10 +414,10 @@ Public Class RptMT0527_Out
 
         intI = 1
         ' Entry 1 with flag 1 shows the group box name followed by the option text that
-        ' gintRbn2_Type selects.
+        ' gintRbn1_Type selects.
         If gudtラジオボックス項目Data(intI).mintFlag = 1 Then
             Me.lbl11.Visible = True
-            Select Case gintRbn2_Type
+            Select Case gintRbn1_Type
                 Case 1
                     Me.lbl11.Text = gudtラジオボックス項目Data(intI).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intI).mstrchkNm1
                 Case 2

@@ -226,6 +226,8 @@ Partial Public Class mFrmMT0527
 
         '画面定義データを取得する
         Call subXml_画面定義_Read()
+        ' Message 90 closed the form, and FormClosed released the common objects.
+        If gobjCommDB Is Nothing Then Exit Sub
 
         'システム情報取得
         gobjSystm.subシステム_Clear_All()
@@ -283,6 +285,9 @@ Partial Public Class mFrmMT0527
     '処理選択画面表示
     Private Sub FrmMT0527_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Dim intI As Integer
+
+        ' Mono raises Shown even after a Close in Load (message 90).
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
 
         With gFrmプリント範囲
             '処理選択画面のイベントマッピング
@@ -422,6 +427,7 @@ Partial Public Class mFrmMT0527
             ' FormClosed cleanup.
             .ShowDialog()
 
+            Me.Enabled = True
             Me.Close()
 
         End With
@@ -486,6 +492,8 @@ Partial Public Class mFrmMT0527
                 MSG = Nothing
 
                 obj.Close()
+                ' Mono closes no disabled form, and this host form is disabled.
+                Me.Enabled = True
                 Me.Close()
 
             End Try

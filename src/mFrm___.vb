@@ -80,6 +80,8 @@ Public Class mFrm集計中
                 End If
                 pbrsyori.Value = pbrsyori.Value + 1
                 Application.DoEvents()
+                ' 中止 closed the form: stop here, so that it ends with Cancel.
+                If gblnCancel Then Return
             Next
 
         Catch excpt As Exception
