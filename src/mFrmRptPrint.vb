@@ -36,14 +36,14 @@ Public Class mFrmRptPrint
         Select Case gintPrintType
             Case 2
                 mRpt.Document.Print(If(gstrPrinterNm = "", gstrIniプリンター, gstrPrinterNm))
-                Close()
+                DialogResult = DialogResult.OK
             Case 3
                 If My.Application.CommandLineArgs.Count = 0 Then
                     Call New Export.Pdf.PdfExport().Export(mRpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
                 Else
                     Call New Export.Pdf.PdfExport().Export(mRpt.Document, gstrIniPDF_PATH & "\" & Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "_" & gstrPGMID & ".PDF")
                 End If
-                Close()
+                DialogResult = DialogResult.OK
         End Select
     End Sub
 
