@@ -127,9 +127,8 @@ Friend Module Prog
                    current = t
                    AddHandler t.Tick, Sub()
                                           Dim f As Form = Top()
-                                          If watch.Elapsed.TotalSeconds > 60 Then
-                                              t.Stop()
-                                              Application.Exit()
+                                          If watch.Elapsed.TotalSeconds > 30 Then
+                                              If f IsNot Nothing Then f.Close()
                                           ElseIf f IsNot Nothing AndAlso f.GetType().Name = "MessageBoxForm" Then
                                               Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                                               f.Close()
