@@ -427,6 +427,7 @@ Partial Public Class mFrmMT0527
             ' FormClosed cleanup.
             .ShowDialog()
 
+            ' Mono closes no disabled form.
             Me.Enabled = True
             Me.Close()
 

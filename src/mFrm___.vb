@@ -4,7 +4,7 @@ Imports System.Data.OracleClient
 ''' <summary>
 ''' Runs each command in order over one connection and stores table i in glstDT(i). DialogResult is
 ''' set to OK only after every command has returned a table; a failed open, a Nothing table or an
-''' exception gives Abort. An empty list still opens the connection and ends with OK.
+''' exception gives Abort, and the 中止 button Cancel. An empty list still opens the connection and ends with OK.
 ''' </summary>
 Public Class mFrm集計中
 
