@@ -1,11 +1,5 @@
 <Collection("MT0527")>
 Public Class CsvTests
-    Private Shared Function Dates(Optional ByVal datFrom As String = "2026/12/01", Optional ByVal datTo As String = "2026/12/02") As [Step]
-        Return [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f)
-                                                       f.txt日付From.Text = datFrom : f.txt日付To.Text = datTo
-                                                   End Sub)
-    End Function
-
     <Fact>
     Public Sub F8_writes_the_CSV_by_store_and_by_date()
         Settings("XmlCSV_WRITE_Last", "1", "XmlCSV_WRITE_PATHLast", "/tmp")

@@ -71,6 +71,13 @@ Friend Module Prog
         Return [When](Function() TypeOf Top() Is T, Sub() act(CType(Top(), T)))
     End Function
 
+    ''' <summary>The date range typed into the print-range screen.</summary>
+    Public Function Dates(Optional ByVal datFrom As String = "2026/12/01", Optional ByVal datTo As String = "2026/12/02") As [Step]
+        Return [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f)
+                                                       f.txt日付From.Text = datFrom : f.txt日付To.Text = datTo
+                                                   End Sub)
+    End Function
+
     ''' <summary>A key pressed on the print-range screen.</summary>
     Public Function Key(ByVal k As Keys) As [Step]
         Return [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f) Press(f, k))

@@ -4,12 +4,6 @@ Imports System.Text.RegularExpressions
 Public Class ReportTests
     Private Shared ReadOnly Detail As New Regex("2026/12/02 +1 +100 +1 +山田 +4900000000011 +りんご +198 +150\r?\n")
 
-    Private Shared Function Dates() As [Step]
-        Return [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f)
-                                                       f.txt日付From.Text = "2026/12/01" : f.txt日付To.Text = "2026/12/02"
-                                                   End Sub)
-    End Function
-
     Private Shared Function Printout(ByVal printer As String) As String
         Return File.ReadAllText(Path.Combine(Path.GetTempPath(), printer & ".txt"))
     End Function

@@ -188,8 +188,8 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>DataInitialize, then FetchData until EOF; a group starts when its field's value changes.</summary>
         Public Sub Run()
             RaiseEvent DataInitialize(Me, EventArgs.Empty)
-            Dim grpH As Section = Sections.FirstOrDefault(Function(s) TypeOf s Is GroupHeader)
-            Dim grpF As Section = Sections.FirstOrDefault(Function(s) TypeOf s Is GroupFooter)
+            Dim grpH As Section = fncSection(Of GroupHeader)()
+            Dim grpF As Section = fncSection(Of GroupFooter)()
             Dim objKey As Object = Nothing
             Dim blnFirst As Boolean = True
             subNewPage()
@@ -206,7 +206,7 @@ Namespace DataDynamics.ActiveReports
                     End If
                 End If
                 blnFirst = False
-                subSection(Sections.FirstOrDefault(Function(s) TypeOf s Is Detail))
+                subSection(fncSection(Of Detail)())
             Loop
             If Not blnFirst Then subSection(grpF)
             subEndPage()
@@ -222,11 +222,16 @@ Namespace DataDynamics.ActiveReports
             Return Sections.FirstOrDefault(Function(s) TypeOf s Is T)
         End Function
 
-        Private Sub subSection(ByVal sec As Section)
-            If sec Is Nothing Then Return
+        ''' <summary>Each control with a DataField takes that field's value.</summary>
+        Private Sub subBind(ByVal sec As Section)
             For Each ctl As ARControl In sec.Controls
                 If ctl.DataField <> "" Then ctl.Text = "" & Convert.ToString(Fields(ctl.DataField).Value)
             Next
+        End Sub
+
+        Private Sub subSection(ByVal sec As Section)
+            If sec Is Nothing Then Return
+            subBind(sec)
             sec.mlstBookmark.Clear()
             sec.subFormat()
             If Not sec.Visible Then Return
@@ -246,9 +251,7 @@ Namespace DataDynamics.ActiveReports
             Document.Pages.Add(mpage)
             Dim secH As Section = fncSection(Of PageHeader)()
             If secH IsNot Nothing Then
-                For Each ctl As ARControl In secH.Controls
-                    If ctl.DataField <> "" Then ctl.Text = "" & Convert.ToString(Fields(ctl.DataField).Value)
-                Next
+                subBind(secH)
                 secH.subFormat()
                 If secH.Visible Then mpage.Lines.AddRange(secH.fncLines())
             End If
@@ -258,10 +261,11 @@ Namespace DataDynamics.ActiveReports
         Private Sub subEndPage()
             Dim secF As Section = fncSection(Of PageFooter)()
             If secF Is Nothing OrElse Not secF.Visible Then Return
-            While mpage.Lines.Count < PageLines - secF.fncLines().Count
+            Dim lstLines As List(Of String) = secF.fncLines()
+            While mpage.Lines.Count < PageLines - lstLines.Count
                 mpage.Lines.Add("")
             End While
-            mpage.Lines.AddRange(secF.fncLines())
+            mpage.Lines.AddRange(lstLines)
         End Sub
     End Class
 
