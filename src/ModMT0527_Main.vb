@@ -159,7 +159,7 @@ Module ModMT0527_Main
     Public Const C_年月日２ As Integer = 21
     Public Const C_年月日３ As Integer = 22
     Public Const C_年月日４ As Integer = 23
-    Public Const C_年月日５ As Integer = 23
+    Public Const C_年月日５ As Integer = 24
 
     Public Const C_店舗１ As Integer = 27
     Public Const C_テンダー As Integer = 28

@@ -653,12 +653,11 @@ Partial Public Class mFrmMT0527
         Call sub各項目定義変換処理(aryXml_data, 23)
 
         ' In VB a string equals Nothing when it is Nothing or empty, so a missing or blank element
-        ' skips its slot. When present, this record is written to slot 23 and replaces the one
-        ' just read from Xml年月日４.
+        ' skips its slot.
         If mXml画面定義.Xml年月日５ = Nothing Then
         Else
             aryXml_data = Split(mXml画面定義.Xml年月日５, ",")
-            Call sub各項目定義変換処理(aryXml_data, 23)
+            Call sub各項目定義変換処理(aryXml_data, 24)
         End If
 
         If mXml画面定義.Xml店舗１ = Nothing Then
@@ -946,7 +945,7 @@ Partial Public Class mFrmMT0527
                     .txt店舗From.Focus()
                     .txt店舗From.SelectAll()
                 Else
-                    .txt年月日From.Focus()
+                    .txt日付From.Focus()
                     .txt日付From.SelectAll()
                 End If
 

@@ -14,6 +14,7 @@ Public Class StartTests
                 Assert.Equal({"0", "99999", Format(Now, "yyyy/MM/dd"), Format(Now, "yyyy/MM/dd")}, {f.txt店舗From.Text, f.txt店舗To.Text, f.txt日付From.Text, f.txt日付To.Text})
                 Assert.True(f.rbn1_1.Checked)
                 Assert.Equal("MT0527ＰＯＳ売変操作確認表", f.Text)
+                Assert.Equal({"年月日４*: ", "年月日５*: "}, {f.gudt項目Data(C_年月日４).mstrName, f.gudt項目Data(C_年月日５).mstrName})
             End Sub), Key(Keys.F1))
         Assert.Equal("ＰＯＳ売変操作確認表", names(0).Trim)
         Assert.Equal("00003", names(8))
