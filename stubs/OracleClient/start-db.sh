@@ -21,6 +21,11 @@ if [ ! -f "$data/PG_VERSION" ]; then
   [ "$(id -u)" = 0 ] && chown postgres "$data"
   as_pg "$bin/initdb" -D "$data" -U postgres -A trust -E UTF8 --locale=C >/dev/null
 fi
+# A server that was killed leaves lock files naming a process that is gone or a zombie: drop them.
+pid=$(head -n 1 "$data/postmaster.pid" 2>/dev/null || true)
+if [ -n "$pid" ] && ! grep -qs '^State:[[:space:]]*[^Z[:space:]]' "/proc/$pid/status"; then
+  rm -f "$data/postmaster.pid" "/tmp/.s.PGSQL.$port.lock"
+fi
 as_pg "$bin/pg_ctl" -D "$data" -o "-h 127.0.0.1 -p $port -k /tmp" -l "$data/server.log" -w start >/dev/null
 if [ -z "$(psql_pg -U postgres -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = '$db'")" ]; then
   psql_pg -U postgres -d postgres -c "CREATE USER $user PASSWORD '$pass'" -c "CREATE DATABASE $db OWNER $user"
