@@ -207,7 +207,7 @@ Public Class RptMT0527_Out
     End Sub
 #End Region
 
-    Private Sub RptMT0504A_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
+    Private Sub RptMT0527_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
         ' Total-only page numbering: the page number and its label are hidden, and Label6 moves
         ' left. SummaryRunning.All makes txtTotalPage count across the whole report rather than
@@ -268,7 +268,7 @@ Public Class RptMT0527_Out
     ''' <summary>
     ''' Called once per record. Each call loads row mintI into the fields, or ends the data.
     ''' </summary>
-    Private Sub RptMT0504A_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptMT0527_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         ' This local i hides the shading counter field. It stays 0 and only indexes the single
         ' product lookup slot below.
         Dim i As Integer = 0
