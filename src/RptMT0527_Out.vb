@@ -247,7 +247,6 @@ Public Class RptMT0527_Out
         ' "#######0" prints at least one digit and no leading zeros, for example 5 prints as "5".
         Me.Fields("SEQ").Value = Format(gobjCommDB.mintPrintSEQ_999, "#######0")
         Me.Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
-        Dim intJ As Integer = 1
 
         '（ラジオボックス表示）------------------------------------
         Select Case gintRbn1_Type
@@ -269,9 +268,6 @@ Public Class RptMT0527_Out
     ''' Called once per record. Each call loads row mintI into the fields, or ends the data.
     ''' </summary>
     Private Sub RptMT0527_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-        ' This local i hides the shading counter field. It stays 0 and only indexes the single
-        ' product lookup slot below.
-        Dim i As Integer = 0
         ' When the cursor passes the last row, EOF ends the data. An empty table ends on the first
         ' call and prints no detail lines.
         If mintI > mintDitailMax - 1 Then
@@ -280,7 +276,6 @@ Public Class RptMT0527_Out
             ' Rows are taken in table order with no sorting here. Lines for one store or date only
             ' sit together if gDBTableM is already ordered by the chosen key.
             mRow_M = gDBTableM.Rows(mintI)
-            Dim intJ As Integer = 1
             '（ラジオボックス表示）------------------------------------
             Select Case gintRbn1_Type
                 Case 1
@@ -310,15 +305,13 @@ Public Class RptMT0527_Out
             ' One lookup slot, index 0, holds the company, store and JAN code used for the product
             ' name lookup.
             With gobjSyohn
-                With .mudtSYOHN(i)
+                With .mudtSYOHN(0)
                     .mintKAISYA = gintIni会社
                     .mintTENPO = mRow_M("TENPO")
                     .mlngCD = mRow_M("JAN")
                 End With
             End With
-            Dim flag As Boolean
-            flag = gobjSyohn.fnc商品_get
-            If flag = True Then
+            If gobjSyohn.fnc商品_get Then
                 ' On a successful lookup, the name comes from slot 0.
                 Me.Fields("NM").Value = gobjSyohn.mudtSYOHN(0).mstrNM
             Else
@@ -347,7 +340,6 @@ Public Class RptMT0527_Out
     End Sub
 
     Private Sub Detail_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles Detail.Format
-        Dim intJ As Integer = 1
         '（ラジオボックス表示）------------------------------------
         Select Case gintRbn1_Type
             Case 1
@@ -410,41 +402,37 @@ Public Class RptMT0527_Out
         ' condition rows are ignored.
         Call Sub検索条件設定(dtbTitle, intMax)
         dtbTitle = Nothing
-        Dim intI As Integer
 
-        intI = 1
         ' Entry 1 with flag 1 shows the group box name followed by the option text that
         ' gintRbn1_Type selects.
-        If gudtラジオボックス項目Data(intI).mintFlag = 1 Then
+        If gudtラジオボックス項目Data(C_ラジオ1).mintFlag = 1 Then
             Me.lbl11.Visible = True
             Select Case gintRbn1_Type
                 Case 1
-                    Me.lbl11.Text = gudtラジオボックス項目Data(intI).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intI).mstrchkNm1
+                    Me.lbl11.Text = gudtラジオボックス項目Data(C_ラジオ1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(C_ラジオ1).mstrchkNm1
                 Case 2
-                    Me.lbl11.Text = gudtラジオボックス項目Data(intI).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intI).mstrchkNm2
+                    Me.lbl11.Text = gudtラジオボックス項目Data(C_ラジオ1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(C_ラジオ1).mstrchkNm2
             End Select
         End If
-        Dim intJ As Integer = 1
         '（ラジオボックス表示）------------------------------------
         Select Case gintRbn1_Type
             ' The first column heading is swapped with the grouping choice, because DATAKEY holds
             ' the date under store grouping and the store under date grouping.
             Case 1
-                Me.lblH1.Text = gudt帳票ヘッダー項目Data(1).mstrHeaderNm2
+                Me.lblH1.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm2
             Case 2
-                Me.lblH1.Text = gudt帳票ヘッダー項目Data(1).mstrHeaderNm1
+                Me.lblH1.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm1
         End Select
 
-        intI = 1
-        Me.lblH2.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm3
-        Me.lblH3.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm4
-        Me.lblH4.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm5
-        Me.lblH5.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm6
-        Me.lblH6.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm7
+        Me.lblH2.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm3
+        Me.lblH3.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm4
+        Me.lblH4.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm5
+        Me.lblH5.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm6
+        Me.lblH6.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm7
 
-        Me.lblH7.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm8
-        Me.lblH8.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm9
-        Me.lblH9.Text = gudt帳票ヘッダー項目Data(intI).mstrHeaderNm10
+        Me.lblH7.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm8
+        Me.lblH8.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm9
+        Me.lblH9.Text = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm10
 
     End Sub
 
@@ -480,7 +468,7 @@ Public Class RptMT0527_Out
         For intI As Integer = 1 To 28
             With gFrmプリント範囲
                 Select Case intI
-                    Case 1
+                    Case C_店舗
                         ' When gintIni処理店舗 is not 99999, the store row is added regardless of the
                         ' flag. In that case it carries only From, and TOFLAG stays at its default
                         ' of 0.
@@ -497,7 +485,7 @@ Public Class RptMT0527_Out
                             dtbTitle.Rows.Add(drowShimeDate)
                         End If
                         ' Flag 10 adds a separate row that reads "自由選択" with no To side.
-                        If .gudt項目Data(intI).mintFlag = 10 Or .gudt項目Data(intI).mintFlag = 10 Then
+                        If .gudt項目Data(intI).mintFlag = 10 Then
                             intJ += 1
                             drowShimeDate = dtbTitle.NewRow
                             drowShimeDate("POSY") = .gudt項目Data(intI).mintPosY
@@ -507,7 +495,7 @@ Public Class RptMT0527_Out
                             drowShimeDate("TOFLAG") = 0
                             dtbTitle.Rows.Add(drowShimeDate)
                         End If
-                    Case 3
+                    Case C_日付
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ += 1
                             drowShimeDate = dtbTitle.NewRow
