@@ -464,9 +464,6 @@ Partial Public Class mFrmMT0527
 
         'ファイル存在チェック
         Dim obj As System.IO.StreamReader
-        Dim objd As XmlData
-
-        Dim MSG As clsCommDB.mclsCommDB
 
         ' With no definition file, the built-in defaults are written to disk and then parsed.
         ' Later runs read that file instead.
@@ -486,11 +483,9 @@ Partial Public Class mFrmMT0527
 
             Catch ex As Exception
 
-                MSG = gobjCommDB
-                If MSG.FncGET_MSG(CInt(90), CInt(90)) Then
-                    MsgBox(MSG.mstrMsg_1)
+                If gobjCommDB.FncGET_MSG(90, 90) Then
+                    MsgBox(gobjCommDB.mstrMsg_1)
                 End If
-                MSG = Nothing
 
                 obj.Close()
                 ' Mono closes no disabled form, and this host form is disabled.
@@ -575,8 +570,6 @@ Partial Public Class mFrmMT0527
 
     Private Sub subXml_to_項目Data()
         Dim aryXml_data() As String
-        Dim intI As Integer
-        Dim udtMst As clsCommDB.mclsCommDB.CfgData
 
         gudt項目Data(0).mintHome = 14
 
@@ -921,7 +914,6 @@ Partial Public Class mFrmMT0527
     End Sub
 
     Public Sub gFrmプリント範囲_ShownGo()
-        Dim intI As Integer
 
         With gFrmプリント範囲
             'タイトル
@@ -957,7 +949,6 @@ Partial Public Class mFrmMT0527
     End Sub
 
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
-        Dim intI As Integer
 
         With gFrmプリント範囲
             Select Case e
@@ -973,7 +964,6 @@ Partial Public Class mFrmMT0527
 
     '条件入力のフォーカスが外れたら
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
-        Dim intI As Integer
 
         ' FormClosed clears gFrmプリント範囲, so a late focus event must stop here.
         If gFrmプリント範囲 Is Nothing Then Exit Sub        '20220208
@@ -1075,9 +1065,7 @@ Partial Public Class mFrmMT0527
 
 
     Private Sub subＣＳＶ書出処理()
-        Dim strRtn As String
         Dim intRtn As Integer
-        Dim MSG As clsCommDB.mclsCommDB
         Dim blnRtn As Boolean
 
         '-------------------------
@@ -1106,7 +1094,6 @@ Partial Public Class mFrmMT0527
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strRtn = gobjCommDB.mstrCSV_Write_File_Name
         intRtn = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 is the only path that writes the file. Statuses 1, 2 and any other value each
@@ -1173,12 +1160,8 @@ Partial Public Class mFrmMT0527
         Dim blnRtn As Boolean
         Dim objRow As DataRow
         Dim strRec As String
-        Dim intI As Integer
-        Dim intJ As Integer
-        Dim udtSyohn As clsSYOHN.mclsSYOHN.Data
         Dim intC As Integer
         Dim blnBMN As Boolean
-        Dim MSG As clsCommDB.mclsCommDB
 
         blnRtn = True
 
@@ -1202,10 +1185,8 @@ Partial Public Class mFrmMT0527
                 'gintRbn1_Type=1  店舗別  ,集計単位,店舗ｺｰﾄﾞ,日付,Reg,伝票番号,担当者ｺｰﾄﾞ,担当者,JAN,商品名,マスタ売価,POS登録売価
                 'gintRbn1_Type=2  日付別  ,集計単位,日付,店舗ｺｰﾄﾞ,Reg,伝票番号,担当者ｺｰﾄﾞ,担当者,JAN,商品名,マスタ売価,POS登録売価
 
-                intI = 2
                 'ヘッダーの表示（タイトル＆ヘッダー行）
                 strRec = ""
-                intJ = 1
                 ' The first four header columns must stay in the same order as the first four
                 ' values written per row below. For 日付別, header B fields 1,4,2,3 give
                 ' 集計単位,日付,店舗ｺｰﾄﾞ,店舗. With gintRbn1_Type 0, neither branch adds these columns.
@@ -1223,14 +1204,14 @@ Partial Public Class mFrmMT0527
 
                 End Select
 
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm5 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm6 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm7 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm8 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm9 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm10 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm11 & ","
-                strRec = strRec & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm12 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm5 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm6 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm7 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm8 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm9 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm10 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm11 & ","
+                strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm12 & ","
 
                 sw.WriteLine(strRec)
 
@@ -1248,20 +1229,19 @@ Partial Public Class mFrmMT0527
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
 
                     strRec = ""
-                    intI = 1
 
                     ' Keep this order matched to the header Select above. Each case writes the
                     ' radio label, then either store code, store name, date or date, store code,
                     ' store name.
                     Select Case gintRbn1_Type
                         Case 1  '店舗別  ,集計単位,店舗ｺｰﾄﾞ,日付,Reg,伝票番号,担当者ｺｰﾄﾞ,担当者,JAN,商品名
-                            strRec = strRec & gudtラジオボックス項目Data(intI).mstrchkNm1 & ","
+                            strRec = strRec & gudtラジオボックス項目Data(C_ラジオ1).mstrchkNm1 & ","
                             strRec = strRec & objRow("TENPO").ToString & ","
                             strRec = strRec & FncTenpo_Nm_Get(objRow("TENPO")) & ","
 
                             strRec = strRec & objRow("S_DATE").ToString & ","
                         Case 2  '日付別  ,集計単位,日付,店舗ｺｰﾄﾞ,Reg,伝票番号,担当者ｺｰﾄﾞ,担当者,JAN,商品名
-                            strRec = strRec & gudtラジオボックス項目Data(intI).mstrchkNm2 & ","
+                            strRec = strRec & gudtラジオボックス項目Data(C_ラジオ1).mstrchkNm2 & ","
                             strRec = strRec & objRow("S_DATE").ToString & ","
 
                             strRec = strRec & objRow("TENPO").ToString & ","
@@ -1288,7 +1268,7 @@ Partial Public Class mFrmMT0527
                             strRec = strRec & .mudtSYOHN(0).mstrNM & ","
                         Else
                             With gobjCommDB
-                                If .FncGET_MSG(CInt(87), CInt(87)) Then
+                                If .FncGET_MSG(87, 87) Then
                                     strRec = strRec & .mstrMsg_1 & ","
                                 End If
                             End With
@@ -1417,10 +1397,8 @@ Partial Public Class mFrmMT0527
                             subプリント実行処理(gDBTableM)
 
                             If mdecRec_Cnt > 0 Then
-                                Dim MSG As clsCommDB.mclsCommDB = gobjCommDB
-
                                 With gobjCommDB
-                                    If .FncGET_MSG(CInt(28), CInt(28)) Then
+                                    If .FncGET_MSG(28, 28) Then
                                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                     End If
                                 End With
@@ -1444,11 +1422,7 @@ Partial Public Class mFrmMT0527
                                     frm = Nothing
                                 End If
                             Else
-                                Dim MSG As clsCommDB.mclsCommDB = gobjCommDB
-
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-
-                                MSG = Nothing
 
                                 .CntFP.cntsubFP_Disp(5)
                             End If
@@ -1494,18 +1468,14 @@ Partial Public Class mFrmMT0527
     ''' </summary>
     Private Function fnc実行条件チェック() As Boolean
         Dim blnRtn As Boolean
-        Dim MSG As clsCommDB.mclsCommDB
-        Dim intI As Integer
 
         blnRtn = True
 
         With gFrmプリント範囲
             If .mblnERR_On Then
-                MSG = gobjCommDB
-                If MSG.FncGET_MSG(CInt(17), CInt(17)) Then
-                    gFrmプリント範囲.CntFP.mcntFPstrMsg = MSG.mstrMsg_1
+                If gobjCommDB.FncGET_MSG(17, 17) Then
+                    gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                 End If
-                MSG = Nothing
                 .CntFP.cntsubFP_Disp(5)
 
                 blnRtn = False
@@ -1523,7 +1493,6 @@ Partial Public Class mFrmMT0527
     '**********************************************************************************
     Private Sub subプリント実行処理(ByRef objDT As DataTable)
         Dim frm As mFrm集計中
-        Dim intRtn As Integer
 
         Dim lstSQL As List(Of OracleCommand)
 
@@ -1534,7 +1503,7 @@ Partial Public Class mFrmMT0527
 
             '実行中メッセージ
             With gobjCommDB
-                If .FncGET_MSG(CInt(37), CInt(37)) Then
+                If .FncGET_MSG(37, 37) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
@@ -1562,8 +1531,6 @@ Partial Public Class mFrmMT0527
             '処理終了             
             .CntFP.mcntFPintPbar(1) = 3
             .CntFP.cntsubFP_Disp(6)
-
-            intRtn = 0
 
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)
@@ -1600,7 +1567,6 @@ Partial Public Class mFrmMT0527
     Private Function fncSQL作成() As List(Of OracleCommand)
         Dim lstCmd As New List(Of OracleCommand)
         Dim strSQL As String
-        Dim intI As Integer
         Dim cmdSQL As OracleCommand
 
         'ＳＱＬを作成する
@@ -1630,7 +1596,6 @@ Partial Public Class mFrmMT0527
         strSQL = strSQL & "A.DELDATE = 0 AND" & ControlChars.CrLf
         strSQL = strSQL & "A.BAIHENFLAG = 1 " & ControlChars.CrLf
 
-        intI = 1
         ' Row order follows the chosen grouping, and GYO keeps the lines of one slip in order.
         ' With gintRbn1_Type 0 no ORDER BY is added.
         Select Case gintRbn1_Type
@@ -1668,10 +1633,7 @@ Partial Public Class mFrmMT0527
     ''' uses a .PDF name. The dialog status is returned unchanged, so 0 means a file was chosen.
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
-        Dim strRtn As String
         Dim intRtn As Integer
-        Dim MSG As clsCommDB.mclsCommDB
-        Dim blnRtn As Boolean
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
 
@@ -1683,12 +1645,11 @@ Partial Public Class mFrmMT0527
         gobjCommDB.pfcCSV_Write_Main()
 
 
-        strRtn = gobjCommDB.mstrCSV_Write_File_Name
         intRtn = gobjCommDB.mintCSV_Write_Status
 
         If intRtn = 0 Then
             With gobjCommDB
-                If .FncGET_MSG(CInt(29), CInt(29)) Then
+                If .FncGET_MSG(29, 29) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
