@@ -400,17 +400,17 @@ Partial Public Class mFrmMT0527
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
             .CntHP.mcntHP_Disp()
 
-            .Fkey(1) = True
-            .Fkey(3) = True
-            .Fkey(5) = True
+            .Fkey(C_F終了) = True
+            .Fkey(C_F中止) = True
+            .Fkey(C_F印刷) = True
 
-            .Fkey(6) = True
-            .Fkey(7) = True
-            .Fkey(8) = True
-            .Fkey(12) = False
+            .Fkey(C_F即印刷) = True
+            .Fkey(C_FＰＤＦ) = True
+            .Fkey(C_FＣＳＶ) = True
+            .Fkey(C_F実行) = False
 
-            .Fkey(13) = True
-            .Fkey(17) = True
+            .Fkey(C_F担当) = True
+            .Fkey(C_F設定) = True
 
             .subFkey_Function()
             ' This uses gudtCommandData(1), which is filled from the command line while the
@@ -418,7 +418,7 @@ Partial Public Class mFrmMT0527
             Call subCommand_処理()
 
             ' Option 1 of the grouping radio (店舗別) is preselected before the form is shown.
-            gFrmプリント範囲.gudtラジオボックス項目Data(1).mblnchkNm1_Chk = True
+            gFrmプリント範囲.gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm1_Chk = True
 
             .gblnSNAME_Home_get = True
             Call subGetSnameNM()
@@ -577,126 +577,126 @@ Partial Public Class mFrmMT0527
         Call sub各項目定義変換処理(aryXml_data, 0)
 
         aryXml_data = Split(mXml画面定義.Xml店舗, ",")
-        Call sub各項目定義変換処理(aryXml_data, 1)
+        Call sub各項目定義変換処理(aryXml_data, C_店舗)
 
         aryXml_data = Split(mXml画面定義.Xml年月, ",")
-        Call sub各項目定義変換処理(aryXml_data, 2)
+        Call sub各項目定義変換処理(aryXml_data, C_年月)
 
         aryXml_data = Split(mXml画面定義.Xml日付, ",")
-        Call sub各項目定義変換処理(aryXml_data, 3)
+        Call sub各項目定義変換処理(aryXml_data, C_日付)
 
         aryXml_data = Split(mXml画面定義.Xml大分類, ",")
-        Call sub各項目定義変換処理(aryXml_data, 4)
+        Call sub各項目定義変換処理(aryXml_data, C_大分)
 
         aryXml_data = Split(mXml画面定義.Xml分類, ",")
-        Call sub各項目定義変換処理(aryXml_data, 5)
+        Call sub各項目定義変換処理(aryXml_data, C_分類)
 
         aryXml_data = Split(mXml画面定義.Xml部門, ",")
-        Call sub各項目定義変換処理(aryXml_data, 6)
+        Call sub各項目定義変換処理(aryXml_data, C_部門)
 
         aryXml_data = Split(mXml画面定義.Xml仕入先, ",")
-        Call sub各項目定義変換処理(aryXml_data, 7)
+        Call sub各項目定義変換処理(aryXml_data, C_仕入先)
 
         aryXml_data = Split(mXml画面定義.Xmlメーカー, ",")
-        Call sub各項目定義変換処理(aryXml_data, 8)
+        Call sub各項目定義変換処理(aryXml_data, C_メーカー)
 
         aryXml_data = Split(mXml画面定義.Xml商品, ",")
-        Call sub各項目定義変換処理(aryXml_data, 9)
+        Call sub各項目定義変換処理(aryXml_data, C_商品)
 
         aryXml_data = Split(mXml画面定義.Xml得意先, ",")
-        Call sub各項目定義変換処理(aryXml_data, 10)
+        Call sub各項目定義変換処理(aryXml_data, C_得意先)
 
         aryXml_data = Split(mXml画面定義.Xml担当者, ",")
-        Call sub各項目定義変換処理(aryXml_data, 11)
+        Call sub各項目定義変換処理(aryXml_data, C_担当者)
 
         aryXml_data = Split(mXml画面定義.Xmlクラス, ",")
-        Call sub各項目定義変換処理(aryXml_data, 12)
+        Call sub各項目定義変換処理(aryXml_data, C_クラス)
 
         aryXml_data = Split(mXml画面定義.Xml委託, ",")
-        Call sub各項目定義変換処理(aryXml_data, 13)
+        Call sub各項目定義変換処理(aryXml_data, C_委託)
 
         aryXml_data = Split(mXml画面定義.Xmlレポート, ",")
-        Call sub各項目定義変換処理(aryXml_data, 14)
+        Call sub各項目定義変換処理(aryXml_data, C_レポート)
 
         aryXml_data = Split(mXml画面定義.Xmlレジ, ",")
-        Call sub各項目定義変換処理(aryXml_data, 15)
+        Call sub各項目定義変換処理(aryXml_data, C_レジ)
 
         aryXml_data = Split(mXml画面定義.Xml品番, ",")
-        Call sub各項目定義変換処理(aryXml_data, 16)
+        Call sub各項目定義変換処理(aryXml_data, C_品番)
 
         aryXml_data = Split(mXml画面定義.Xmlカラー, ",")
-        Call sub各項目定義変換処理(aryXml_data, 17)
+        Call sub各項目定義変換処理(aryXml_data, C_カラー)
 
         aryXml_data = Split(mXml画面定義.Xmlサイズ, ",")
-        Call sub各項目定義変換処理(aryXml_data, 18)
+        Call sub各項目定義変換処理(aryXml_data, C_サイズ)
 
         aryXml_data = Split(mXml画面定義.Xml季節, ",")
-        Call sub各項目定義変換処理(aryXml_data, 19)
+        Call sub各項目定義変換処理(aryXml_data, C_季節)
 
         aryXml_data = Split(mXml画面定義.Xml年月日, ",")
-        Call sub各項目定義変換処理(aryXml_data, 20)
+        Call sub各項目定義変換処理(aryXml_data, C_年月日)
 
         aryXml_data = Split(mXml画面定義.Xml年月日２, ",")
-        Call sub各項目定義変換処理(aryXml_data, 21)
+        Call sub各項目定義変換処理(aryXml_data, C_年月日２)
 
         aryXml_data = Split(mXml画面定義.Xml年月日３, ",")
-        Call sub各項目定義変換処理(aryXml_data, 22)
+        Call sub各項目定義変換処理(aryXml_data, C_年月日３)
 
         aryXml_data = Split(mXml画面定義.Xml年月日４, ",")
-        Call sub各項目定義変換処理(aryXml_data, 23)
+        Call sub各項目定義変換処理(aryXml_data, C_年月日４)
 
         ' In VB a string equals Nothing when it is Nothing or empty, so a missing or blank element
         ' skips its slot.
         If mXml画面定義.Xml年月日５ = Nothing Then
         Else
             aryXml_data = Split(mXml画面定義.Xml年月日５, ",")
-            Call sub各項目定義変換処理(aryXml_data, 24)
+            Call sub各項目定義変換処理(aryXml_data, C_年月日５)
         End If
 
         If mXml画面定義.Xml店舗１ = Nothing Then
         Else
             aryXml_data = Split(mXml画面定義.Xml店舗１, ",")
-            Call sub各項目定義変換処理(aryXml_data, 27)
+            Call sub各項目定義変換処理(aryXml_data, C_店舗１)
         End If
 
         If mXml画面定義.Xmlテンダー = Nothing Then
         Else
             aryXml_data = Split(mXml画面定義.Xmlテンダー, ",")
-            Call sub各項目定義変換処理(aryXml_data, 28)
+            Call sub各項目定義変換処理(aryXml_data, C_テンダー)
         End If
 
         'チェックボックス定義
         '-------------------------------------------------------------------
         aryXml_data = Split(mXml画面定義.Xmlチェック1, ",")
-        Call subチェックボックス定義変換処理(aryXml_data, 1)
+        Call subチェックボックス定義変換処理(aryXml_data, C_チェック1)
 
         aryXml_data = Split(mXml画面定義.Xmlチェック2, ",")
-        Call subチェックボックス定義変換処理(aryXml_data, 2)
+        Call subチェックボックス定義変換処理(aryXml_data, C_チェック2)
 
         'ラジオボタン定義
         '-------------------------------------------------------------------
         aryXml_data = Split(mXml画面定義.Xmlラジオ1, ",")
-        Call subラジオボックス定義変換処理(aryXml_data, 1)
+        Call subラジオボックス定義変換処理(aryXml_data, C_ラジオ1)
 
         aryXml_data = Split(mXml画面定義.Xmlラジオ2, ",")
-        Call subラジオボックス定義変換処理(aryXml_data, 2)
+        Call subラジオボックス定義変換処理(aryXml_data, C_ラジオ2)
 
         aryXml_data = Split(mXml画面定義.Xmlラジオ3, ",")
-        Call subラジオボックス定義変換処理(aryXml_data, 3)
+        Call subラジオボックス定義変換処理(aryXml_data, C_ラジオ3)
 
         'CSVデータ書き込み時のヘッダー名称
         '-------------------------------------------------------------------
         aryXml_data = Split(mXml画面定義.Xml帳票ヘッダーA, ",")
-        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, 1)
+        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, C_ヘッダー1)
 
         aryXml_data = Split(mXml画面定義.Xml帳票ヘッダーB, ",")
-        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, 2)
+        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, C_ヘッダー2)
 
         aryXml_data = Split(mXml画面定義.Xml帳票ヘッダーC, ",")
-        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, 3)
+        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, C_ヘッダー3)
 
         aryXml_data = Split(mXml画面定義.Xml帳票ヘッダーD, ",")
-        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, 4)
+        Call sub帳票ヘッダー項目定義変換処理(aryXml_data, C_ヘッダー4)
 
         gstrPrinterNm = mXml画面定義.Xmlプリンター
 
@@ -848,7 +848,7 @@ Partial Public Class mFrmMT0527
 
             ' Item 16 (品番) keeps its bounds as text because its default bounds are not numbers.
             ' All other items convert them to Long.
-            If intI = 16 Then
+            If intI = C_品番 Then
                 .mstrInitFrom = strData(13)
                 .mstrInitTo = strData(14).Trim
             Else
@@ -933,7 +933,7 @@ Partial Public Class mFrmMT0527
             ' When the processing-store setting is 99999, focus goes to the store box if the store
             ' item is shown (flag 1). Otherwise it goes to the date.
             If gintIni処理店舗 = 99999 Then
-                If .gudt項目Data(1).mintFlag = 1 Then
+                If .gudt項目Data(C_店舗).mintFlag = 1 Then
                     .txt店舗From.Focus()
                     .txt店舗From.SelectAll()
                 Else
@@ -1192,15 +1192,15 @@ Partial Public Class mFrmMT0527
                 ' 集計単位,日付,店舗ｺｰﾄﾞ,店舗. With gintRbn1_Type 0, neither branch adds these columns.
                 Select Case gintRbn1_Type
                     Case 1
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm1 & ","
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm2 & ","
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm3 & ","
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm4 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm1 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm2 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm3 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm4 & ","
                     Case 2
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm1 & ","
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm4 & ","
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm2 & ","
-                        strRec = strRec & gudt帳票ヘッダー項目Data(2).mstrHeaderNm3 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm1 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm4 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm2 & ","
+                        strRec = strRec & gudt帳票ヘッダー項目Data(C_ヘッダー2).mstrHeaderNm3 & ","
 
                 End Select
 
@@ -1331,20 +1331,20 @@ Partial Public Class mFrmMT0527
             End If
 
             Select Case e
-                Case 17     '設定
+                Case C_F設定     '設定
                     frm設定 = New FrmMT0527_設定
                     frm設定.ShowDialog()
                     frm設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
-                Case 1                                      '終了
+                Case C_F終了                                '終了
                     ' The staff number is copied back from the print-range form so FormClosed
                     ' saves the current value.
                     glngIni担当者 = .glngIni担当者
                     .Close()
                     Me.Close()
 
-                Case 5                                  '画面出力・・・実行チェックあり
+                Case C_F印刷                            '画面出力・・・実行チェックあり
                     If fnc実行条件チェック() Then
 
                         Try
@@ -1368,7 +1368,7 @@ Partial Public Class mFrmMT0527
                         End Try
 
                     End If
-                Case 6          '即字印
+                Case C_F即印刷    '即字印
                     If fnc実行条件チェック() Then
 
                         Try
@@ -1390,7 +1390,7 @@ Partial Public Class mFrmMT0527
                         End Try
 
                     End If
-                Case 7                                  'ＰＤＦ
+                Case C_FＰＤＦ                          'ＰＤＦ
                     If fnc実行条件チェック() Then
                         Try
                             'データ取得
@@ -1433,7 +1433,7 @@ Partial Public Class mFrmMT0527
                         End Try
                     End If
 
-                Case 8
+                Case C_FＣＳＶ
                     'データ取得
 
                     If fnc実行条件チェック() Then
