@@ -509,7 +509,6 @@ Module ModMT0527_Main
     Public Sub subGetSnameNM()
         ' Builds the schema of gdtbSname, then fills it. FncSNAME_Get depends on this having run.
         Dim Pkey(1) As DataColumn
-        Dim strSQL As String = ""           ' SQL
         '***** 名称マスタからデータを取得
         Pkey(0) = gdtbSname.Columns.Add("MAIN", GetType(Integer))
         Pkey(1) = gdtbSname.Columns.Add("SUB", GetType(Long))

@@ -1479,7 +1479,6 @@ Partial Public Class mFrmMT0527
                 .CntFP.cntsubFP_Disp(5)
 
                 blnRtn = False
-                Exit Function
             End If
         End With
 
