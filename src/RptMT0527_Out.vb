@@ -21,7 +21,7 @@ Public Class RptMT0527_Out
     ''' Read once, when the report object is built, so gDBTableM must already hold every row before
     ''' New is called. Rows added later are not printed.
     ''' </summary>
-    Dim mintDitailMax As Int32 = gDBTableM.Rows.Count
+    Dim mintDetailMax As Int32 = gDBTableM.Rows.Count
     Dim mRow_M As DataRow
 #Region " Windows フォーム デザイナで生成されたコード "
     Public Sub New()
@@ -260,7 +260,7 @@ Public Class RptMT0527_Out
 
         ''プログレスバーの最大値を設定
 
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
     End Sub
 
@@ -270,7 +270,7 @@ Public Class RptMT0527_Out
     Private Sub RptMT0527_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         ' When the cursor passes the last row, EOF ends the data. An empty table ends on the first
         ' call and prints no detail lines.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
         Else
             ' Rows are taken in table order with no sorting here. Lines for one store or date only
@@ -373,7 +373,7 @@ Public Class RptMT0527_Out
         ' the loop added them.
         Dim sortExpression As String = " POSY "
         Dim intMax As Integer
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
 
         ' Starts at -1 and is raised once per row added, so it ends as the last row index. If it
         ' is still -1, Sub検索条件設定 runs no iterations.
@@ -436,7 +436,7 @@ Public Class RptMT0527_Out
 
     End Sub
 
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String))
         dtbtitle.Columns.Add("POSY", GetType(Integer))
@@ -461,7 +461,7 @@ Public Class RptMT0527_Out
     ''' </summary>
     Private Sub Sub検索条件格納(ByRef dtbTitle As DataTable, ByRef intJ As Integer)
 
-        Dim drowShimeDate As DataRow
+        Dim drowTitle As DataRow
 
         ' Only items 1 (store) and 3 (date) produce rows. The other item numbers in the range add
         ' nothing.
@@ -474,41 +474,41 @@ Public Class RptMT0527_Out
                         ' of 0.
                         If .gudt項目Data(intI).mintFlag = 1 Or gintIni処理店舗 <> 99999 Then
                             intJ += 1
-                            drowShimeDate = dtbTitle.NewRow
-                            drowShimeDate("POSY") = .gudt項目Data(intI).mintPosY
-                            drowShimeDate("NAME") = Replace(.gudt項目Data(intI).mstrName, "*", "")
-                            drowShimeDate("FROM") = gFrmプリント範囲.txt店舗From.Text
+                            drowTitle = dtbTitle.NewRow
+                            drowTitle("POSY") = .gudt項目Data(intI).mintPosY
+                            drowTitle("NAME") = Replace(.gudt項目Data(intI).mstrName, "*", "")
+                            drowTitle("FROM") = gFrmプリント範囲.txt店舗From.Text
                             If gintIni処理店舗 = 99999 Then
-                                drowShimeDate("TO") = gFrmプリント範囲.txt店舗To.Text
-                                drowShimeDate("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
+                                drowTitle("TO") = gFrmプリント範囲.txt店舗To.Text
+                                drowTitle("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
                             End If
-                            dtbTitle.Rows.Add(drowShimeDate)
+                            dtbTitle.Rows.Add(drowTitle)
                         End If
                         ' Flag 10 adds a separate row that reads "自由選択" with no To side.
                         If .gudt項目Data(intI).mintFlag = 10 Then
                             intJ += 1
-                            drowShimeDate = dtbTitle.NewRow
-                            drowShimeDate("POSY") = .gudt項目Data(intI).mintPosY
-                            drowShimeDate("NAME") = Replace(.gudt項目Data(intI).mstrName, "*", "")
-                            drowShimeDate("FROM") = "自由選択"
-                            drowShimeDate("TO") = ""
-                            drowShimeDate("TOFLAG") = 0
-                            dtbTitle.Rows.Add(drowShimeDate)
+                            drowTitle = dtbTitle.NewRow
+                            drowTitle("POSY") = .gudt項目Data(intI).mintPosY
+                            drowTitle("NAME") = Replace(.gudt項目Data(intI).mstrName, "*", "")
+                            drowTitle("FROM") = "自由選択"
+                            drowTitle("TO") = ""
+                            drowTitle("TOFLAG") = 0
+                            dtbTitle.Rows.Add(drowTitle)
                         End If
                     Case C_日付
                         If .gudt項目Data(intI).mintFlag = 1 Then
                             intJ += 1
-                            drowShimeDate = dtbTitle.NewRow
-                            drowShimeDate("POSY") = .gudt項目Data(intI).mintPosY
-                            drowShimeDate("NAME") = Replace(.gudt項目Data(intI).mstrName, "*", "")
-                            drowShimeDate("FROM") = gFrmプリント範囲.txt日付From.Text
+                            drowTitle = dtbTitle.NewRow
+                            drowTitle("POSY") = .gudt項目Data(intI).mintPosY
+                            drowTitle("NAME") = Replace(.gudt項目Data(intI).mstrName, "*", "")
+                            drowTitle("FROM") = gFrmプリント範囲.txt日付From.Text
                             ' The date To value is shown only while its text box is visible on the
                             ' print range form.
                             If gFrmプリント範囲.txt日付To.Visible = True Then
-                                drowShimeDate("TO") = gFrmプリント範囲.txt日付To.Text
-                                drowShimeDate("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
+                                drowTitle("TO") = gFrmプリント範囲.txt日付To.Text
+                                drowTitle("TOFLAG") = .gudt項目Data(intI).mintToTxtFlag
                             End If
-                            dtbTitle.Rows.Add(drowShimeDate)
+                            dtbTitle.Rows.Add(drowTitle)
                         End If
                 End Select
             End With
