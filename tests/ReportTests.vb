@@ -31,8 +31,10 @@ Public Class ReportTests
         Settings("XmlPrintNo", "998", "Xmlプリンター", "PRN_MT0527")
         Rows(20261202)
         Dim first As String = ""
+        File.Delete(Path.Combine(Path.GetTempPath(), "PRN_MT0527.txt"))
         Run(Dates(), [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f) f.rbn1_2.Checked = True), Key(Keys.F6),
-            [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f) first = Printout("PRN_MT0527")), Key(Keys.F6), Key(Keys.F1))
+            [When](Function() File.Exists(Path.Combine(Path.GetTempPath(), "PRN_MT0527.txt")) AndAlso TypeOf Top() Is Frmプリント範囲.mFrmプリント範囲, Sub() first = Printout("PRN_MT0527")),
+            Key(Keys.F6), Key(Keys.F1))
         Assert.Contains("印刷No：999", first)
         Assert.Matches("集計単位\s+日付別", first)
         Assert.Contains("日付：2026/12/01", first)
