@@ -4,8 +4,13 @@ Imports System.Text.RegularExpressions
 Public Class ReportTests
     Private Shared ReadOnly Detail As New Regex("2026/12/02 +1 +100 +1 +山田 +4900000000011 +りんご +198 +150\r?\n")
 
+    ''' <summary>The file the report stand-in prints to for this printer.</summary>
+    Private Shared Function PrintFile(ByVal printer As String) As String
+        Return Path.Combine(Path.GetTempPath(), printer & ".txt")
+    End Function
+
     Private Shared Function Printout(ByVal printer As String) As String
-        Return File.ReadAllText(Path.Combine(Path.GetTempPath(), printer & ".txt"))
+        Return File.ReadAllText(PrintFile(printer))
     End Function
 
     <Fact>
@@ -31,9 +36,9 @@ Public Class ReportTests
         Settings("XmlPrintNo", "998", "Xmlプリンター", "PRN_MT0527")
         Rows(20261202)
         Dim first As String = ""
-        File.Delete(Path.Combine(Path.GetTempPath(), "PRN_MT0527.txt"))
+        File.Delete(PrintFile("PRN_MT0527"))
         Run(Dates(), [On](Of Frmプリント範囲.mFrmプリント範囲)(Sub(f) f.rbn1_2.Checked = True), Key(Keys.F6),
-            [When](Function() File.Exists(Path.Combine(Path.GetTempPath(), "PRN_MT0527.txt")) AndAlso TypeOf Top() Is Frmプリント範囲.mFrmプリント範囲, Sub() first = Printout("PRN_MT0527")),
+            [When](Function() File.Exists(PrintFile("PRN_MT0527")) AndAlso TypeOf Top() Is Frmプリント範囲.mFrmプリント範囲, Sub() first = Printout("PRN_MT0527")),
             Key(Keys.F6), Key(Keys.F1))
         Assert.Contains("印刷No：999", first)
         Assert.Matches("集計単位\s+日付別", first)
@@ -86,7 +91,7 @@ Public Class ReportTests
                                                                                                          f.cboPrinter.Text = name
                                                                                                          If ok Then f.btnOK.PerformClick() Else f.btnCancel.PerformClick()
                                                                                                      End Sub)
-        File.Delete(Path.Combine(Path.GetTempPath(), "PRN_SETTEI.txt"))
+        File.Delete(PrintFile("PRN_SETTEI"))
         Run(Key(Keys.F5 Or Keys.Shift), printer("PRN_SETTEI", True), Key(Keys.F5 Or Keys.Shift), printer("PRN_OTHER", False),
             Dates(), Key(Keys.F6), Key(Keys.F1))
         Assert.Contains("印刷No", Printout("PRN_SETTEI"))
